@@ -1,0 +1,1 @@
+<%@ Page AutoEventWireup="false" Inherits="servicios_json_serv_misservicios" %>
