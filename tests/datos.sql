@@ -1,0 +1,16 @@
+INSERT INTO seg_perfil VALUES (1,'tecnico');
+INSERT INTO gui_funcionalidad VALUES (1,3,'rep_indicador');
+INSERT INTO seg_perfil_funcionalidad VALUES (1,1,1,'http://rep',1);
+INSERT INTO seg_usuario VALUES (1,'tecnico','clave',1,1),(2,'inactivo','clave',0,1),(3,'nuevo','clave',1,1);
+INSERT INTO seg_sesion VALUES ('t1',1,datetime('now')),('vieja',3,'2000-01-01');
+INSERT INTO servicio VALUES (1,1,'a',0),(2,1,'cerrado',1),(3,2,'b',0);
+INSERT INTO actividad VALUES (1,1,'a',0),(2,1,'reportada',1);
+INSERT INTO lista_chequeo VALUES (1,1,'a'),(2,1,'b'),(3,3,'c');
+INSERT INTO definicion VALUES (1,'a');
+INSERT INTO texto_defecto VALUES (1,'a');
+INSERT INTO sucursal VALUES (1,'a'),(2,'b');
+INSERT INTO modelo_equipo VALUES (1,'a'),(2,'b');
+INSERT INTO plantilla VALUES (1,'Bomba A',1,1),(2,'Bomba B',1,1),(3,'Motor',2,1),(4,'Bomba C',1,2),(5,'Bomba D',1,1);
+INSERT INTO atributo VALUES (1,'a'),(2,'b');
+INSERT INTO opcion_atributo VALUES (1,1,'a'),(2,1,'b'),(3,2,'c');
+INSERT INTO plantilla_opcion VALUES (1,1),(2,3),(5,2);
