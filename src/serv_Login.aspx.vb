@@ -36,7 +36,8 @@ Partial Class servicios_json_serv_Login
             Dim str_usuarioDesen As String = ""
             Dim str_contrasenaDesen As String = ""
             samm_web.web.s_cerrarSesioneshuerfanas()
-            If t_obj_criptografia.f_str_desencriptarLogin(str_usuarioDesen, str_contrasenaDesen, str_usuario) = "" Then
+            str_status = t_obj_criptografia.f_str_desencriptarLogin(str_usuarioDesen, str_contrasenaDesen, str_usuario)
+            If str_status = "" Then
                 Dim est_variables As est_VariablesAutenticacion = t_obj_usuario.f_est_validarUsuario(str_usuarioDesen, str_contrasenaDesen, "01", str_idSesion)
                 bln_sesionActiva = est_variables.bln_sesionActiva
                 bln_accesoActivo = est_variables.bln_accesoActivo
@@ -64,7 +65,7 @@ Partial Class servicios_json_serv_Login
     Private Sub f_autenticarReporte(p_str_usuario As String, p_str_contrasena As String, p_str_idPerfil As Integer)
         Dim dtt_permisoReporte As DataTable = capadatos.samm_datos.seg_perfil_funcionalidad.f_dttseg_perfil_funcionalidades("gui_funcionalidad_id_tipoFuncionalidad=3 and gui_funcionalidad_nombreControl='rep_indicador' and id_perfil = " & p_str_idPerfil & " and (perfil_funcionalidad <> '' and perfil_funcionalidad is not null) and active = 1", "", "id,perfil_funcionalidad as URLreporte,id_perfil, seg_perfil_perfil, active", "")
         If dtt_permisoReporte.Rows.Count > 0 Then
-            Dim str_urlReporte As String = Convert.ToString(dtt_permisoReporte.Rows(0).Item("URLreporte")) & "/forms/publica//mirezo.aspx?u=" & p_str_usuario & "&p=" & p_str_contrasena
+            Dim str_urlReporte As String = Convert.ToString(dtt_permisoReporte.Rows(0).Item("URLreporte")) & "/forms/publica//mirezo.aspx?u=" & HttpUtility.UrlEncode(p_str_usuario) & "&p=" & HttpUtility.UrlEncode(p_str_contrasena)
             Session.Add("authREP", "consumirWSRest('" & System.Web.HttpUtility.JavaScriptStringEncode(str_urlReporte) & "', 'GET', '', false);")
             Session.Add("urlREP", dtt_permisoReporte.Rows(0).Item("URLreporte"))
         Else
