@@ -18,9 +18,9 @@ Partial Class servicios_json_serv_misservicios
 
     Private Function dttRespuesta() As DataTable
         Dim str_instruccion As String = Request.QueryString("p")
-        Dim int_idTecnico As Integer
+        Dim int_idServicio As Integer
         Dim int_idUsuario As Integer = m_objApp.a_idTecnico
-        int_idTecnico = Request.QueryString("ot")
+        int_idServicio = Request.QueryString("ot")
 
         If int_idUsuario > 0 Then
             Dim obj_api As samcore.IServicios = samcore.FServicios.getServicios("01", "", int_idUsuario)
@@ -28,9 +28,9 @@ Partial Class servicios_json_serv_misservicios
                 Case "bnj" 'bandeja de servicios
                     Return obj_api.bandejaServicios
                 Case "act" 'actividades a reportar
-                    Return obj_api.actividadesReportar(int_idTecnico)
+                    Return obj_api.actividadesReportar(int_idServicio)
                 Case "lst" 'lista de chequeo
-                    Return obj_api.listaChequeo(int_idTecnico)
+                    Return obj_api.listaChequeo(int_idServicio)
                 Case "img" 'lista de definiciones
                     Return m_objApp.definiciones
                 Case "tdf" 'textos por defecto
