@@ -45,7 +45,7 @@ Partial Class servicios_json_serv_Login
                 bln_autenticado = est_variables.bln_autenticado
 
                 If est_variables.bln_autenticado Then
-                    f_autenticarReporte(str_usuarioDesen, str_contrasenaDesen, est_variables.int_id_perfil)
+                    s_autenticarReporte(str_usuarioDesen, str_contrasenaDesen, est_variables.int_id_perfil)
                 End If
             End If
         End If
@@ -62,8 +62,8 @@ Partial Class servicios_json_serv_Login
 
     'verifica si existe autorización para ver los reportes.
     'si existe, se autoriza y actuliza las variables de sesion, de lo contrarío se almacena nulo.
-    Private Sub f_autenticarReporte(p_str_usuario As String, p_str_contrasena As String, p_str_idPerfil As Integer)
-        Dim dtt_permisoReporte As DataTable = capadatos.samm_datos.seg_perfil_funcionalidad.f_dttseg_perfil_funcionalidades("gui_funcionalidad_id_tipoFuncionalidad=3 and gui_funcionalidad_nombreControl='rep_indicador' and id_perfil = " & p_str_idPerfil & " and (perfil_funcionalidad <> '' and perfil_funcionalidad is not null) and active = 1", "", "id,perfil_funcionalidad as URLreporte,id_perfil, seg_perfil_perfil, active", "")
+    Private Sub s_autenticarReporte(p_str_usuario As String, p_str_contrasena As String, p_int_idPerfil As Integer)
+        Dim dtt_permisoReporte As DataTable = capadatos.samm_datos.seg_perfil_funcionalidad.f_dttseg_perfil_funcionalidades("gui_funcionalidad_id_tipoFuncionalidad=3 and gui_funcionalidad_nombreControl='rep_indicador' and id_perfil = " & p_int_idPerfil & " and (perfil_funcionalidad <> '' and perfil_funcionalidad is not null) and active = 1", "", "id,perfil_funcionalidad as URLreporte,id_perfil, seg_perfil_perfil, active", "")
         If dtt_permisoReporte.Rows.Count > 0 Then
             Dim str_urlReporte As String = Convert.ToString(dtt_permisoReporte.Rows(0).Item("URLreporte")) & "/forms/publica//mirezo.aspx?u=" & HttpUtility.UrlEncode(p_str_usuario) & "&p=" & HttpUtility.UrlEncode(p_str_contrasena)
             Session.Add("authREP", "consumirWSRest('" & System.Web.HttpUtility.JavaScriptStringEncode(str_urlReporte) & "', 'GET', '', false);")
